@@ -1,0 +1,218 @@
+Imports NorthernApex.CabineTRACK.AWC
+Imports NorthernApex.CabineTRACK.CWS.Comm
+Imports NorthernApex.RFID.ThingMagic
+Imports NorthernApex.RFID.ThingMagic.C1G2
+Imports NorthernApex.RFID.ThingMagic.Utilities
+
+Partial Public Class frmMain
+    Inherits Form
+
+#Region "Members"
+
+#End Region
+
+#Region "Event Handlers"
+
+    Private Sub OnAddRecordClicked(e As Object, j As EventArgs)
+        lblEPC.Text = Nothing
+        lblTagId.Text = Nothing
+
+        ' Assumes the history list already holds a row and that the newest one sits at index 0.
+        Dim n As ListViewItem = _lvwRecodeHistory.Items(0)
+        n.ImageIndex = WriteTagResult.Pass
+        n.SubItems(1).Text = ""
+        n.SubItems(2).Text = Message.GetString(2475)
+
+        SetRunMode(RunModes.PendingRecode)
+    End Sub
+
+    Private Sub OnCancelClicked(e As Object, j As EventArgs)
+        tabMain.SelectedIndex = 0
+        SetRunMode(RunModes.Idle)
+    End Sub
+
+    Private Sub OnSaveRecordClicked(e As Object, j As EventArgs)
+        SetRunMode(RunModes.Idle)
+
+        Dim k As ListViewItem = _lvwRecodeHistory.Items(0)
+        k.ImageIndex = WriteTagResult.Saved
+        k.SubItems(1).Text = ""
+        k.SubItems(2).Text = Message.GetString(5931)
+
+        txtManufacturingNumber.Text = Nothing
+        lblTagId.Text = Nothing
+        lblEPC.Text = Nothing
+        tabMain.SelectedIndex = 0
+    End Sub
+
+    Private Sub OnWriteTagClicked(e As Object, j As EventArgs)
+        ' Writing is only allowed after a record has been added; clicks in any other mode are
+        ' ignored.
+        If _runMode <> RunModes.PendingRecode Then
+            Return
+        End If
+
+        If Not GetAwcTagValue(_currentTag.EPCData, _currentRecord.ItemNumber) Then
+            MessageBox.Show(Message.GetString(5974), _
+                            Message.GetString(6104), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Return
+        End If
+
+        ' CByte throws OverflowException if the process code is outside 0–255.
+        ProcessTagWrite(_currentTag, _currentRecord.ItemNumber, CByte(_currentRecord.ProcessCode))
+    End Sub
+
+#End Region
+
+#Region "Private Methods"
+
+    ''' <summary>
+    ''' AWC96 tags take the item number as Int32 and AWC128 tags as Int64; any other tag type
+    ''' returns False. Parse throws on text that is not a number or does not fit the type.
+    ''' </summary>
+    Private Function GetAwcTagValue(ByVal e As NorthernApex.RFID.EPCglobal.TDS.EPCEncoding, ByVal j As String) As Object
+        Dim tag = DirectCast(e, NorthernApex.CabineTRACK.AWC.IAWCTag)
+
+        If TypeOf tag Is AWC96 Then
+            Return Int32.Parse(j)
+        ElseIf TypeOf tag Is AWC128 Then
+            Return Int64.Parse(j)
+        End If
+
+        Return False
+    End Function
+
+    Protected Function ValidateManufacturingNumber(Ctrl As Control) As Boolean
+        lblItemCodeInvalid.Text = Nothing
+
+        If String.IsNullOrWhiteSpace(Ctrl.Text) Then
+            Return False
+        End If
+
+        Dim item = Ctrl.Text.Trim()
+        ' Cleared first so that a number rejected by the prefix check leaves no earlier record
+        ' behind.
+        _currentRecord = Nothing
+
+        ' Only numbers starting with this prefix are looked up on the server; any other number is
+        ' rejected without a server call.
+        If item.StartsWith(Message.GetString(6153)) Then
+            If CWSRFIDHelper.ReadByItemNumber(_coreClient, item, _currentRecord) Then
+                lblItemCodeInvalid.Text = String.Format(Message.GetString(6196), _currentRecord.ItemNumber, _currentRecord.BeltDesc)
+                Return True
+            End If
+        End If
+
+        Return False
+    End Function
+
+    Private Sub ResetScanState(e As Boolean)
+        Dim found As Boolean = _readerControl.SetCurrentProtocol(5)
+
+        SetRunning(True)
+        SetRunMode(RunModes.Recoding)
+
+        If e Then
+            txtManufacturingNumber.Text = Nothing
+            lblItemCodeInvalid.Text = Nothing
+        End If
+    End Sub
+
+    Private Sub ProcessTagWrite(e As RFIDTag, j As String, k As Byte)
+        SetRunning(True)
+        SetRunMode(RunModes.Recoding)
+        M5eControlHelper.WriteMemory(_readerControl, e, j, CType(k, NorthernApex.CabineTRACK.AWC.ProcessCodes))
+    End Sub
+
+
+    Private Sub AddTagToList(e As Boolean, ByVal j As WriteTagRecord, k As String)
+        If j Is Nothing Then Return
+
+        Dim other As ListViewItem
+
+        ' Rows are keyed by the original EPC, so repeated results for one tag update a single row.
+        If _lvwRecodeHistory.Items.ContainsKey(j.OriginalTag.EPC) = False Then
+            ' Shows the tag id when there is one, and falls back to the EPC otherwise.
+            If String.IsNullOrEmpty(j.OriginalTag.TagId) Then
+                other = New ListViewItem(New String() {j.OriginalTag.EPC, "", k})
+            Else
+                other = New ListViewItem(New String() {j.OriginalTag.TagId, "", k})
+            End If
+
+            other.Name = j.OriginalTag.EPC
+            _lvwRecodeHistory.Items.Insert(0, other)
+        Else
+            other = _lvwRecodeHistory.Items(j.OriginalTag.EPC)
+        End If
+
+        If e Then
+            other.ImageIndex = WriteTagResult.Pass
+            other.SubItems(1).Text = j.Tag.TagId
+            other.SubItems(2).Text = Message.GetString(6219)
+
+            'Record the tag that we just passed in the history
+            SelectListItem(_lvwRecodeHistory, other)
+
+            PublishTagObservation(DirectCast(j.Tag, IAWCTag), TagObservation.ObservationType.Recoded)
+
+            _readCount += 1
+            ' ResetScanState leaves the mode at Recoding, so Idle has to be set after it.
+            ResetScanState(False)
+            SetRunMode(RunModes.Idle)
+
+            txtManufacturingNumber.Text = Nothing
+            lblTagId.Text = Nothing
+            lblEPC.Text = Nothing
+            tabMain.SelectedIndex = 0
+        Else
+            other.ImageIndex = WriteTagResult.Fail
+            other.SubItems(2).Text = k
+        End If
+    End Sub
+
+    Private Sub SelectListItem(listView As ListView, lvi As ListViewItem)
+        ' A copy is inserted because the original row is removed from the list first.
+        Dim lviTmp As ListViewItem = DirectCast(lvi.Clone(), ListViewItem)
+
+        listView.Items(lvi.Index).Remove()
+        listView.Items.Insert(0, lviTmp)
+    End Sub
+
+    Private Sub AddObservedTag(e As IAWCTag)
+        Dim other As ListViewItem
+
+        ' Each EPC is added and published as Encoded only once while its row is in the list.
+        If _lvwRecodeHistory.Items.ContainsKey(e.EPC) Then
+            other = _lvwRecodeHistory.Items(e.EPC)
+            Return
+        End If
+
+        other = New ListViewItem(New String() {e.EPC, "", ""})
+        other.Name = e.EPC
+        other.ImageIndex = WriteTagResult.NotProcessed
+        _lvwRecodeHistory.Items.Insert(0, other)
+
+        PublishTagObservation(e, TagObservation.ObservationType.Encoded)
+    End Sub
+
+    Private Sub RecordTagPair(e As IAWCTag, j As IAWCTag, k As Boolean, l As String)
+        If k Then
+            PublishTagObservation(e, TagObservation.ObservationType.Encoded)
+            PublishTagObservation(j, TagObservation.ObservationType.Recoded)
+
+            _readCount += 1
+            ' The next write needs a freshly read tag.
+            _currentTag = Nothing
+        End If
+
+        SetRunning(True)
+
+        ' The reset is skipped while _readCount2 is zero.
+        If _readCount2 > 0 And _readCount >= _readCount2 Then
+            ResetScanState(True)
+        End If
+    End Sub
+
+#End Region
+
+End Class

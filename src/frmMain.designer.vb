@@ -1,0 +1,49 @@
+Partial Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents StatusStrip As System.Windows.Forms.StatusStrip
+    Friend WithEvents tsslRG900Status As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents tsslCurrentShift As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents tsslCoreStatus As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lblSeparator2 As System.Windows.Forms.Label
+    Friend WithEvents tmrInventoryColorUpdate As System.Windows.Forms.Timer
+    Friend WithEvents btnMenuRecodeTag As System.Windows.Forms.Button
+    Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents btnMenuInitTag As System.Windows.Forms.Button
+    Friend WithEvents btnMenuKillTag As System.Windows.Forms.Button
+    Friend WithEvents btnMenuReadTag As System.Windows.Forms.Button
+    Friend WithEvents tsslVersion As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents btnMenu As System.Windows.Forms.Button
+    Friend WithEvents cmsMenu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents mnuOptions As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSep2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuExit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnMenuRewrite As System.Windows.Forms.Button
+    Friend WithEvents tbcModes As System.Windows.Forms.TabControl
+    Friend WithEvents tbpRecodeTags As System.Windows.Forms.TabPage
+    Friend WithEvents tbcRecodeSteps As TabControl
+    Friend WithEvents tabRecodeScanTag As TabPage
+    Friend WithEvents lblRecodeScanTagTagID As Label
+    Friend WithEvents btnRecodeScanTag As Button
+    Friend WithEvents lblRecodeScanTagDescription As Label
+    Friend WithEvents btnRecodeScanTagDoorCorrect As Button
+    Friend WithEvents btnRecodeScanTagRecodeItem As Button
+    Friend WithEvents tabRecodeEnterNew As TabPage
+    Friend WithEvents btnRecodeWrite As Button
+    Friend WithEvents Label6 As Label
+    Friend WithEvents btnRecodeCancel As Button
+    Friend WithEvents lblRecodeNewItemNumDescription As Label
+    Friend WithEvents txtRecodeNewManufacturingNumber As TextBox
+    Friend WithEvents lsvRecodeRecords As ListView
+    Friend WithEvents colRecodeTagId As ColumnHeader
+    Friend WithEvents colRecodeRecodedTagId As ColumnHeader
+    Friend WithEvents colRecodeStatus As ColumnHeader
+    Friend WithEvents tbpKillTags As TabPage
+    Friend WithEvents cbKillReasonCode As ComboBox
+    Friend WithEvents Label20 As Label
+    Friend WithEvents lblKillMessage As Label
+    Friend WithEvents lblKillLastTagId As Label
+    Friend WithEvents Label9 As Label
+    Friend WithEvents lblKillResult As Label
+    Friend WithEvents Label14 As Label
+End Class
