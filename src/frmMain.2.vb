@@ -27,7 +27,7 @@ Partial Public Class frmMain
     Protected Overrides Sub OnLoad(e As System.EventArgs)
         MyBase.OnLoad(e)
 
-        Me.lblVersion.Text = String.Format(NorthernApex.CodeFramework.Application.Data("VersionText"), My.Application.Info.Version.ToString())
+        Me.tsslVersion.Text = String.Format(NorthernApex.CodeFramework.Application.Data("VersionText"), My.Application.Info.Version.ToString())
 
         Me.InitializeSystemTrayEventHandlers()
 
@@ -46,20 +46,20 @@ Partial Public Class frmMain
         _validator = New NorthernApex.Windows.Forms.FormValidator()
         AddHandler _validator.ControlValidated, AddressOf mRecodeValidator_ControlValidated
 
-        _validator.Validate(Me.cmbRecodeUPC, Nothing, AddressOf ValidateManufacturingNumber, True)
+        _validator.Validate(Me.txtRecodeNewManufacturingNumber, Nothing, AddressOf ValidateManufacturingNumber, True)
 
         ' Clear the designer text so no stale status, shift, tag or EPC/UPC values show before
         ' live data arrives.
-        Me.lblReaderStatus.Text = Nothing
-        Me.lblServiceStatus.Text = Nothing
-        Me.lblShift.Text = Nothing
+        Me.tsslRG900Status.Text = Nothing
+        Me.tsslCoreStatus.Text = Nothing
+        Me.tsslCurrentShift.Text = Nothing
         Me.lblTagsRead.Text = Nothing
         Me.lblTagsSent.Text = Nothing
         Me.txtRecodeUPC.Text = Nothing
         Me.lblCurrentEPC.Text = Nothing
         Me.lblCurrentUPC.Text = Nothing
         Me.UltraLabel54.Text = Nothing
-        Me.cmbRecodeUPC.Value = Nothing
+        Me.txtRecodeNewManufacturingNumber.Text = Nothing
         Me.lstTags.Items.Clear()
         Me.lblKillEPC.Text = Nothing
         Me.lblKillUPC.Text = Nothing
@@ -81,7 +81,7 @@ Partial Public Class frmMain
 
         UpdateShiftStatus()
 
-        Me.tabMain.SelectedIndex = 0
+        Me.tbcRecodeSteps.SelectedIndex = 0
 
         'connect to the core service
         Me._coreClient = CoreClientControlFactory.GetInstance(App.Configuration.ServiceAddress, Globals.GetStationId(), App.Configuration.ServiceTimeout)
@@ -122,7 +122,7 @@ Partial Public Class frmMain
         Me._readerControl.ReadPower = App.Configuration.ReadPower
         Me._readerControl.Start()
 
-        Me.UpdateButtonStates(Me.btnRecode)
+        Me.UpdateButtonStates(Me.btnMenuRecodeTag)
     End Sub
 
     ''' <summary>
@@ -142,11 +142,11 @@ Partial Public Class frmMain
             ' The button state for the current mode is restored whatever the operator answers.
             Select Case Me._runMode
                 Case RunModes.TagInitialization
-                    Me.UpdateButtonStates(Me.btnInitialize)
+                    Me.UpdateButtonStates(Me.btnMenuInitTag)
                 Case RunModes.ReadTags
-                    Me.UpdateButtonStates(Me.btnReadTags)
+                    Me.UpdateButtonStates(Me.btnMenuReadTag)
                 Case RunModes.RecodeScanTags
-                    Me.UpdateButtonStates(Me.btnRecode)
+                    Me.UpdateButtonStates(Me.btnMenuRecodeTag)
                 Case RunModes.KillTags
                     Me.UpdateButtonStates(Me.btnKillTag)
                 Case RunModes.Idle
@@ -185,10 +185,10 @@ Partial Public Class frmMain
 
     Private Sub OnTabSelected(ByVal sender As Object, ByVal e As System.Windows.Forms.TabControlEventArgs)
         ' Entering the recode tab clears the user, UPC and tank inputs from any earlier recode.
-        If e.TabPage Is Me.uTabRecodeTag Then
-            Me.cmbUserID.Value = Nothing
+        If e.TabPage Is Me.tbpRecodeTags Then
+            Me.cmbUserID.Text = Nothing
             Me.txtRecodeUPC.Text = Nothing
-            Me.cmbTankId.Value = Nothing
+            Me.cmbTankId.Text = Nothing
         End If
     End Sub
 

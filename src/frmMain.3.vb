@@ -14,11 +14,11 @@ Partial Public Class frmMain
 #Region "Event Handlers"
 
     Private Sub OnAddRecordClicked(e As Object, j As EventArgs)
-        lblEPC.Text = Nothing
-        lblTagId.Text = Nothing
+        lblRecodeScanTagDescription.Text = Nothing
+        lblRecodeScanTagTagID.Text = Nothing
 
         ' Assumes the history list already holds a row and that the newest one sits at index 0.
-        Dim n As ListViewItem = _lvwRecodeHistory.Items(0)
+        Dim n As ListViewItem = lsvRecodeRecords.Items(0)
         n.ImageIndex = WriteTagResult.Pass
         n.SubItems(1).Text = ""
         n.SubItems(2).Text = Message.GetString(2475)
@@ -27,22 +27,22 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub OnCancelClicked(e As Object, j As EventArgs)
-        tabMain.SelectedIndex = 0
+        tbcRecodeSteps.SelectedIndex = 0
         SetRunMode(RunModes.Idle)
     End Sub
 
     Private Sub OnSaveRecordClicked(e As Object, j As EventArgs)
         SetRunMode(RunModes.Idle)
 
-        Dim k As ListViewItem = _lvwRecodeHistory.Items(0)
+        Dim k As ListViewItem = lsvRecodeRecords.Items(0)
         k.ImageIndex = WriteTagResult.Saved
         k.SubItems(1).Text = ""
         k.SubItems(2).Text = Message.GetString(5931)
 
-        txtManufacturingNumber.Text = Nothing
-        lblTagId.Text = Nothing
-        lblEPC.Text = Nothing
-        tabMain.SelectedIndex = 0
+        txtRecodeNewManufacturingNumber.Text = Nothing
+        lblRecodeScanTagTagID.Text = Nothing
+        lblRecodeScanTagDescription.Text = Nothing
+        tbcRecodeSteps.SelectedIndex = 0
     End Sub
 
     Private Sub OnWriteTagClicked(e As Object, j As EventArgs)
@@ -52,7 +52,7 @@ Partial Public Class frmMain
             Return
         End If
 
-        If Not GetAwcTagValue(_currentTag.EPCData, _currentRecord.ItemNumber) Then
+        If TypeOf GetAwcTagValue(_currentTag.EPCData, _currentRecord.ItemNumber) Is Boolean Then
             MessageBox.Show(Message.GetString(5974), _
                             Message.GetString(6104), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return
@@ -83,7 +83,7 @@ Partial Public Class frmMain
     End Function
 
     Protected Function ValidateManufacturingNumber(Ctrl As Control) As Boolean
-        lblItemCodeInvalid.Text = Nothing
+        lblRecodeNewItemNumDescription.Text = Nothing
 
         If String.IsNullOrWhiteSpace(Ctrl.Text) Then
             Return False
@@ -98,7 +98,7 @@ Partial Public Class frmMain
         ' rejected without a server call.
         If item.StartsWith(Message.GetString(6153)) Then
             If CWSRFIDHelper.ReadByItemNumber(_coreClient, item, _currentRecord) Then
-                lblItemCodeInvalid.Text = String.Format(Message.GetString(6196), _currentRecord.ItemNumber, _currentRecord.BeltDesc)
+                lblRecodeNewItemNumDescription.Text = String.Format(Message.GetString(6196), _currentRecord.ItemNumber, _currentRecord.BeltDesc)
                 Return True
             End If
         End If
@@ -113,8 +113,8 @@ Partial Public Class frmMain
         SetRunMode(RunModes.Recoding)
 
         If e Then
-            txtManufacturingNumber.Text = Nothing
-            lblItemCodeInvalid.Text = Nothing
+            txtRecodeNewManufacturingNumber.Text = Nothing
+            lblRecodeNewItemNumDescription.Text = Nothing
         End If
     End Sub
 
@@ -131,7 +131,7 @@ Partial Public Class frmMain
         Dim other As ListViewItem
 
         ' Rows are keyed by the original EPC, so repeated results for one tag update a single row.
-        If _lvwRecodeHistory.Items.ContainsKey(j.OriginalTag.EPC) = False Then
+        If lsvRecodeRecords.Items.ContainsKey(j.OriginalTag.EPC) = False Then
             ' Shows the tag id when there is one, and falls back to the EPC otherwise.
             If String.IsNullOrEmpty(j.OriginalTag.TagId) Then
                 other = New ListViewItem(New String() {j.OriginalTag.EPC, "", k})
@@ -140,9 +140,9 @@ Partial Public Class frmMain
             End If
 
             other.Name = j.OriginalTag.EPC
-            _lvwRecodeHistory.Items.Insert(0, other)
+            lsvRecodeRecords.Items.Insert(0, other)
         Else
-            other = _lvwRecodeHistory.Items(j.OriginalTag.EPC)
+            other = lsvRecodeRecords.Items(j.OriginalTag.EPC)
         End If
 
         If e Then
@@ -151,7 +151,7 @@ Partial Public Class frmMain
             other.SubItems(2).Text = Message.GetString(6219)
 
             'Record the tag that we just passed in the history
-            SelectListItem(_lvwRecodeHistory, other)
+            SelectListItem(lsvRecodeRecords, other)
 
             PublishTagObservation(DirectCast(j.Tag, IAWCTag), TagObservation.ObservationType.Recoded)
 
@@ -160,10 +160,10 @@ Partial Public Class frmMain
             ResetScanState(False)
             SetRunMode(RunModes.Idle)
 
-            txtManufacturingNumber.Text = Nothing
-            lblTagId.Text = Nothing
-            lblEPC.Text = Nothing
-            tabMain.SelectedIndex = 0
+            txtRecodeNewManufacturingNumber.Text = Nothing
+            lblRecodeScanTagTagID.Text = Nothing
+            lblRecodeScanTagDescription.Text = Nothing
+            tbcRecodeSteps.SelectedIndex = 0
         Else
             other.ImageIndex = WriteTagResult.Fail
             other.SubItems(2).Text = k
@@ -182,15 +182,15 @@ Partial Public Class frmMain
         Dim other As ListViewItem
 
         ' Each EPC is added and published as Encoded only once while its row is in the list.
-        If _lvwRecodeHistory.Items.ContainsKey(e.EPC) Then
-            other = _lvwRecodeHistory.Items(e.EPC)
+        If lsvRecodeRecords.Items.ContainsKey(e.EPC) Then
+            other = lsvRecodeRecords.Items(e.EPC)
             Return
         End If
 
         other = New ListViewItem(New String() {e.EPC, "", ""})
         other.Name = e.EPC
         other.ImageIndex = WriteTagResult.NotProcessed
-        _lvwRecodeHistory.Items.Insert(0, other)
+        lsvRecodeRecords.Items.Insert(0, other)
 
         PublishTagObservation(e, TagObservation.ObservationType.Encoded)
     End Sub

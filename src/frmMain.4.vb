@@ -38,13 +38,13 @@ Partial Public Class frmMain
 					lblStatus.Text = String.Format(My.Resources.Strings.App_NotInCWSMessage & ": {0}", GetKey(objAWCTag))
 				End If
 
-				lblTagInfo.Text = GetDescriptor(objAWCTag)
+				lblRecodeScanTagTagID.Text = GetDescriptor(objAWCTag)
 
 				oListViewItem = New ListViewItem(New String() {GetEPC(objAWCTag), "", ""})
 				oListViewItem.ImageKey = GetIcon(objAWCTag)
 				' Newest reads go to the top. Each row keeps its read time in UTC.
 				oListViewItem.Tag = Date.UtcNow
-				listViewRead1.Items.Insert(0, oListViewItem)
+				lsvRecodeRecords.Items.Insert(0, oListViewItem)
 
 				PublishTagObservation(objAWCTag, TagObservation.ObservationType.Feedback)
 
@@ -73,9 +73,9 @@ Partial Public Class frmMain
 	End Sub
 
 	Private Sub OnResetCountClick(sender As Object, e As EventArgs)
-		lvwHistory.Items.Clear()
+		lvwInventory.Items.Clear()
 		SelectedIndex = 0
-		lblCount.Text = SelectedIndex.ToString()
+		lblReadTagCount.Text = SelectedIndex.ToString()
 	End Sub
 
 	Private Sub StartIdleMode()
@@ -107,7 +107,7 @@ Partial Public Class frmMain
 	End Sub
 
 	Private Sub OnMenuButtonClick(sender As Object, e As EventArgs)
-		Me.cmsRead.Show(Me.btnRead.PointToScreen(New Point(0, 0)), ToolStripDropDownDirection.AboveRight)
+		Me.cmsMenu.Show(Me.btnMenu.PointToScreen(New Point(0, 0)), ToolStripDropDownDirection.AboveRight)
 	End Sub
 
 	Private Sub OnSettingsClick(sender As Object, e As EventArgs)
@@ -119,9 +119,9 @@ Partial Public Class frmMain
 				Dim rfidAllow As Byte = App.Configuration.ReadTagsAllow
 				Dim rfidAction As Byte = App.Configuration.ReadTagsAction
 				Dim readEnabled As Byte = App.Configuration.ReadTagsEnabled
-				Dim tzExpire As TimeSpan = App.Configuration.TimeZoneExpire
-				Dim tzRefresh As TimeSpan = App.Configuration.TimeZoneRefresh
-				Dim tzRollover As TimeSpan = App.Configuration.TimeZoneRollover
+				Dim tzExpire As TimeSpan = App.Configuration.ShiftClosure
+				Dim tzRefresh As TimeSpan = App.Configuration.ShiftStartTime
+				Dim tzRollover As TimeSpan = App.Configuration.ShiftEndTime
 				Dim UseLogging As Boolean = App.Configuration.UseLogging
 				Dim Username As String = App.Configuration.Username
 
@@ -140,12 +140,12 @@ Partial Public Class frmMain
 					_coreClient.SetCredentials(App.Configuration.Username, Globals.GetServicePassword())
 				End If
 
-				If (App.Configuration.TimeZoneExpire <> tzExpire OrElse
-					(App.Configuration.TimeZoneRefresh <> tzRefresh OrElse
-					 App.Configuration.TimeZoneRollover <> tzRollover)) Then
+				If (App.Configuration.ShiftClosure <> tzExpire OrElse
+					(App.Configuration.ShiftStartTime <> tzRefresh OrElse
+					 App.Configuration.ShiftEndTime <> tzRollover)) Then
 					' TagManager takes the ShiftManager, so it is rebuilt whenever the shift
 					' timings change.
-					_shiftManager = New ShiftManager(App.Configuration.TimeZoneExpire, App.Configuration.TimeZoneRefresh, App.Configuration.TimeZoneRollover)
+					_shiftManager = New ShiftManager(App.Configuration.ShiftClosure, App.Configuration.ShiftStartTime, App.Configuration.ShiftEndTime)
 					AddHandler _shiftManager.OnShiftChange, AddressOf OnShiftChanged
 					UpdateShiftStatus()
 
@@ -197,7 +197,7 @@ Partial Public Class frmMain
 	End Sub
 
 	Private Sub UpdateShiftStatus()
-		tsslShift.Text = String.Format("Shift {0} - {1}", _shiftManager.ShiftNumber.ToString(), _shiftManager.ShiftStart)
+		tsslCurrentShift.Text = String.Format("Shift {0} - {1}", _shiftManager.ShiftNumber.ToString(), _shiftManager.ShiftStart)
 	End Sub
 
 End Class

@@ -29,10 +29,10 @@ Partial Public Class frmMain
             ' only.
             Case RunModes.TagInitialization
 
-                lblLastRead = Me.lblLastRead
-                lblValidTags = Me.lblValidTags
-                lbltoRecodeEC = Me.lbltoRecodeEC
-                btnRewrite = Me.btnRewrite
+                lblLastRead = Me.lblLastTagIdValue
+                lblValidTags = Me.lblMessageValue
+                lbltoRecodeEC = Me.lblCountStatus
+                btnRewrite = Me.btnWriteTag
 
             Case RunModes.ReadTags
                 Exit Sub
@@ -120,7 +120,7 @@ Partial Public Class frmMain
 
                 ' The status is refreshed first, and the mode is rerun only when the form's
                 ' controls pass validation.
-                If Me._formValidator.Validate(Me.Controls) Then
+                If Me._validator.Validate(Me.Controls) Then
                     RunCurrentMode()
                 End If
             End If

@@ -110,7 +110,7 @@ Partial Public Class frmMain
 
             Dim item As ListViewItem
             ' Items are keyed by EPC text through item.Name, so each EPC occupies one row.
-            Dim found As ListViewItem() = lvTags.Items.Find(epc, False)
+            Dim found As ListViewItem() = lvwInventory.Items.Find(epc, False)
             If found IsNot Nothing AndAlso found.Length > 0 Then
                 item = found(0)
                 ' Column 2 holds the read count as integer text. Anything else there makes CInt
@@ -138,10 +138,10 @@ Partial Public Class frmMain
                 item.Tag = DateTime.Now
                 item.UseItemStyleForSubItems = True
                 ' New tags go at the top so the latest arrivals stay visible.
-                lvTags.Items.Insert(0, item)
+                lvwInventory.Items.Insert(0, item)
                 ' SelectedIndex counts distinct tags added, not total reads.
                 SelectedIndex += 1
-                lblTagCount.Text = SelectedIndex.ToString()
+                lblReadTagCount.Text = SelectedIndex.ToString()
             End If
         Next
         Me.ResumeLayout()
@@ -149,7 +149,7 @@ Partial Public Class frmMain
 
     Private Sub UpdateTagAges()
         Me.SuspendLayout()
-        For Each item As ListViewItem In lvTags.Items
+        For Each item As ListViewItem In lvwInventory.Items
             If item.Tag IsNot Nothing Then
                 Dim lastSeen As DateTime = If(TypeOf item.Tag Is DateTime, DirectCast(item.Tag, DateTime), DateTime.MinValue)
                 Dim elapsed As TimeSpan = DateTime.Now - lastSeen
@@ -196,9 +196,9 @@ Partial Public Class frmMain
         If pending > 0 Then
             status = status & String.Format(ResourceStringReader.GetString(7651), pending)
         End If
-        lblStatus.Text = status
-        lblStatus.BackColor = If(connected, Color.Green, Color.Yellow)
-        lblStatus.ForeColor = If(connected, Color.White, Color.Black)
+        tsslCoreStatus.Text = status
+        tsslCoreStatus.BackColor = If(connected, Color.Green, Color.Yellow)
+        tsslCoreStatus.ForeColor = If(connected, Color.White, Color.Black)
     End Sub
 
     Private Sub SetRunMode(mode As RunModes)

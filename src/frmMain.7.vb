@@ -21,6 +21,20 @@ Partial Public Class frmMain
         ReadTagForKill = 8
         RewriteTags = 9
         ReadTagForRewrite = 10
+        PendingRecode = 11
+        Recoding = 12
+        Reading = 13
+        Paused = 14
+    End Enum
+
+    ''' <summary>
+    ''' Outcome of a tag in the recode list, kept as the row's image index
+    ''' </summary>
+    Protected Enum WriteTagResult
+        Pass = 0
+        Fail = 1
+        Saved = 2
+        NotProcessed = 3
     End Enum
 
 
@@ -72,14 +86,14 @@ Partial Public Class frmMain
             fld_txt = _readerControl.ConnectionString
         End If
 
-        Me.ToggleStatusLabel.Text = "Connection: " & fld_txt
+        Me.tsslRG900Status.Text = "Connection: " & fld_txt
 
-        Me.ToggleStatusLabel.BackColor = If(
+        Me.tsslRG900Status.BackColor = If(
             allowConnect,
             Color.LightGreen,
             Color.LightCoral)
 
-        Me.ToggleStatusLabel.ForeColor = If(
+        Me.tsslRG900Status.ForeColor = If(
             allowConnect,
             Color.Black,
             Color.White)
@@ -180,54 +194,54 @@ Partial Public Class frmMain
     ''' Highlights the selected mode button and shows the matching page
     ''' </summary>
     Private Sub UpdateButtonStates(btn As Button)
-        Me.cmdAction1.BackColor = SystemColors.Control
-        Me.cmdAction2.BackColor = SystemColors.Control
-        Me.cmdAction3.BackColor = SystemColors.Control
-        Me.cmdAction4.BackColor = SystemColors.Control
-        Me.cmdAction5.BackColor = SystemColors.Control
+        Me.btnMenuRecodeTag.BackColor = SystemColors.Control
+        Me.btnMenuKillTag.BackColor = SystemColors.Control
+        Me.btnMenuInitTag.BackColor = SystemColors.Control
+        Me.btnMenuReadTag.BackColor = SystemColors.Control
+        Me.btnMenuRewrite.BackColor = SystemColors.Control
 
         If btn IsNot Nothing Then
             btn.BackColor = Color.LightSkyBlue
 
-            ' Clicking the active button again does nothing, except cmdAction2, which is always
+            ' Clicking the active button again does nothing, except btnMenuKillTag, which is always
             ' processed again and so asks for the password again.
-            If _actionButton IsNot btn OrElse btn Is Me.cmdAction2 Then
+            If _actionButton IsNot btn OrElse btn Is Me.btnMenuKillTag Then
                 Select Case CStr(btn.Tag)
                     Case "Action1"
-                        Me.tabActions.SelectedIndex = 0
+                        Me.tbcModes.SelectedIndex = 0
 
                     Case "Action2"
                         ' If the password fails, the previous button is highlighted again. If that
-                        ' was this same mode, it falls back to cmdAction1. The call below does not
+                        ' was this same mode, it falls back to btnMenuRecodeTag. The call below does not
                         ' ask again because its button is already the active one.
                         If Not VerifyPassword(App.Configuration.AdminPassword) Then
                             If CStr(_actionButton.Tag) = "Action2" Then
-                                _actionButton = Me.cmdAction1
+                                _actionButton = Me.btnMenuRecodeTag
                             End If
                             UpdateButtonStates(_actionButton)
                             Return
                         End If
-                        Me.tabActions.SelectedIndex = 1
+                        Me.tbcModes.SelectedIndex = 1
                         MessageBox.Show("Proceed with caution.", "Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
 
                     Case "Action3"
                         If _actionButton Is btn Then
                             Return
                         End If
-                        Me.tabActions.SelectedIndex = 2
+                        Me.tbcModes.SelectedIndex = 2
 
                     Case "Action4"
-                        Me.tabActions.SelectedIndex = 3
+                        Me.tbcModes.SelectedIndex = 3
 
                     Case "Action5"
                         If Not VerifyPassword(App.Configuration.AdminPassword) Then
                             If CStr(_actionButton.Tag) = "Action5" Then
-                                _actionButton = Me.cmdAction1
+                                _actionButton = Me.btnMenuRecodeTag
                             End If
                             UpdateButtonStates(_actionButton)
                             Return
                         End If
-                        Me.tabActions.SelectedIndex = 4
+                        Me.tbcModes.SelectedIndex = 4
                 End Select
 
                 ' This is only reached when the tab actually switched. A failed password returns
