@@ -7,10 +7,9 @@ Public Class frmOptions
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' The settings edited here; the reader's cannot change while a run is active
+    ''' The settings edited here
     ''' </summary>
     Private Shared ReadOnly Settings As String() = {"UseLogging", "Username", "ShiftStartTime", "ShiftEndTime", "ShiftClosure", "ReaderPort", "ReadPower", "ReadTagsUseLocalKey", "ReadTagsAllow", "ReadTagsAction", "ReadTagsEnabled"}
-    Private Shared ReadOnly ReaderSettings As String() = {"ReaderPort", "ReadPower"}
 
     Friend WithEvents tlpSettings As TableLayoutPanel
     Friend WithEvents btnOK As Button
@@ -20,8 +19,7 @@ Public Class frmOptions
         Me.tlpSettings = New TableLayoutPanel() With {.Name = "tlpSettings", .Dock = DockStyle.Top, .ColumnCount = 2, .AutoSize = True}
         For Each key In Settings
             Me.tlpSettings.Controls.Add(New Label() With {.Text = key, .AutoSize = True})
-            Me.tlpSettings.Controls.Add(New TextBox() With {.Name = "txt" & key, .Text = App.Configuration(key), .Width = 250,
-                                                            .ReadOnly = running AndAlso ReaderSettings.Contains(key)})
+            Me.tlpSettings.Controls.Add(New TextBox() With {.Name = "txt" & key, .Text = App.Configuration(key), .Width = 250})
         Next
         Me.btnOK = New Button() With {.Name = "btnOK", .Text = "OK", .DialogResult = DialogResult.OK, .Dock = DockStyle.Right}
         Me.btnCancel = New Button() With {.Name = "btnCancel", .Text = "Cancel", .DialogResult = DialogResult.Cancel, .Dock = DockStyle.Right}
@@ -30,7 +28,7 @@ Public Class frmOptions
         Me.CancelButton = Me.btnCancel
         Me.ClientSize = New Size(420, 340)
         Me.StartPosition = FormStartPosition.CenterParent
-        Me.Text = "Options - reader " & If(reader.IsConnected, reader.PortName, "not connected")
+        Me.Text = "Options - reader " & If(reader.IsConnected, reader.PortName, "not connected") & If(running, " - run active", "")
     End Sub
 
     Private Sub OnOKClick(sender As Object, e As EventArgs) Handles btnOK.Click

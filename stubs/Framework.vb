@@ -6,14 +6,19 @@ Imports System.Threading
 
 Namespace NorthernApex.CodeFramework
 
-    ''' <summary>The program's texts, read from the appSettings of its own config file.</summary>
+    ''' <summary>The program's texts and settings, read from the appSettings of its own config file.</summary>
     Public NotInheritable Class Application
+        Private Shared _settings As KeyValueConfigurationCollection
+
         Public Shared Function Data(key As String) As String
-            Return ConfigurationManager.AppSettings(key)
+            If _settings Is Nothing Then Initialize()
+            Dim setting = _settings(key)
+            Return If(setting Is Nothing, Nothing, setting.Value)
         End Function
 
+        ''' <summary>Reads the config file again.</summary>
         Public Shared Sub Initialize()
-            ConfigurationManager.RefreshSection("appSettings")
+            _settings = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None).AppSettings.Settings
         End Sub
     End Class
 
@@ -237,7 +242,7 @@ Namespace NorthernApex.Windows.Forms
     Public NotInheritable Class UIHelper
         ''' <summary>Whether the value is listed in the comma-separated appSettings entry.</summary>
         Public Shared Function IsUiEnabled(value As String, setting As String) As Boolean
-            Dim listed = If(ConfigurationManager.AppSettings(setting), "")
+            Dim listed = If(NorthernApex.CodeFramework.Application.Data(setting), "")
             Return listed.Split(","c).Any(Function(v) v.Trim() = value)
         End Function
     End Class

@@ -3,7 +3,6 @@
 ' file is there the reader is connected, and its thread reads the file every cycle and raises
 ' what lies there. It has no antenna to pause: Pause, Resume and StartReading only keep the
 ' state that IsIdle and IsReadComplete report.
-Imports System.Configuration
 Imports NorthernApex.CabineTRACK.AWC
 
 Namespace NorthernApex.RFID.ThingMagic.C1G2
@@ -127,7 +126,7 @@ Namespace NorthernApex.RFID.ThingMagic
 
         ''' <summary>Opens the field file that the station's ReaderPort setting names.</summary>
         Public Overrides Sub Start()
-            OpenSerial(ConfigurationManager.AppSettings("ReaderPort"))
+            OpenSerial(NorthernApex.CodeFramework.Application.Data("ReaderPort"))
             Connect()
             MyBase.Start()
         End Sub
