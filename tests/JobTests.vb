@@ -159,7 +159,11 @@ Public Class JobTests
         Dim at = Function(t As Date) t.TimeOfDay.ToString("hh\:mm\:ss")
         Using s As New Station({}, "ShiftStartTime", at(start), "ShiftEndTime", at(start.AddHours(1)), "ShiftClosure", at(start.AddHours(2)))
             Assert.Equal("Shift 3 - " & start.AddHours(2).AddDays(-1).ToString(), s.Form.tsslCurrentShift.Text)
+            s.Form.txtRecodeNewManufacturingNumber.Text = "615300202"
+            File.Delete(Path.Combine(s.Service, "records.txt"))
             Assert.True(s.WaitFor(Function() s.Form.tsslCurrentShift.Text = "Shift 1 - " & start.ToString()))
+            ' The shift change validates the form again, and the number is no longer on the service.
+            Assert.True(s.WaitFor(Function() Not s.Form.btnRecodeWrite.Enabled))
         End Using
     End Sub
 

@@ -94,7 +94,7 @@ Friend NotInheritable Class Station
         Form.txtRecodeNewManufacturingNumber.Text = itemNumber
     End Sub
 
-    ''' <summary>Answers the next modal dialog.</summary>
+    ''' <summary>Answers the next modal dialog; one that comes unasked for is closed.</summary>
     Public Sub Answer(reply As Action(Of Form))
         _answers.Enqueue(reply)
     End Sub
@@ -112,10 +112,10 @@ Friend NotInheritable Class Station
 
     Private Sub OnTick(sender As Object, e As EventArgs)
         Dim dialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso Not _answered.Contains(f))
-        If dialog Is Nothing OrElse _answers.Count = 0 Then Return
+        If dialog Is Nothing Then Return
         _answered.Add(dialog)
         Captions.Add(dialog.Text)
-        _answers.Dequeue()(dialog)
+        If _answers.Count = 0 Then dialog.Close() Else _answers.Dequeue()(dialog)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
