@@ -171,11 +171,10 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub SelectListItem(listView As ListView, lvi As ListViewItem)
-        ' A copy is inserted because the original row is removed from the list first.
-        Dim lviTmp As ListViewItem = DirectCast(lvi.Clone(), ListViewItem)
-
+        ' The row itself is moved to the top: removed from the list first, then inserted. A
+        ' clone of it shows no sub-item text under Mono.
         listView.Items(lvi.Index).Remove()
-        listView.Items.Insert(0, lviTmp)
+        listView.Items.Insert(0, lvi)
     End Sub
 
     Private Sub AddObservedTag(e As IAWCTag)
