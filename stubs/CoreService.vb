@@ -128,9 +128,11 @@ Namespace NorthernApex.CabineTRACK.CWS.Comm
         End Sub
 
         Protected Overrides Sub Cycle()
+            ' A client whose connection changed resumes sending on its next cycle.
             If IsConnected <> _connected Then
                 _connected = IsConnected
                 RaiseEvent ConnectionStatusChanged(Me, _connected)
+                Return
             End If
             Dim item As Tuple(Of Integer, TagObservation) = Nothing
             Do While _connected AndAlso _queue.TryPeek(item)

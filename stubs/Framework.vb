@@ -129,9 +129,9 @@ Namespace NorthernApex.Logger
     End Class
 
     Public Module Logging
-        ''' <summary>The logger itself, for calls such as log.SetLevel.</summary>
+        ''' <summary>The logger, for calls such as log.SetLevel that reach its shared members.</summary>
         Public Function Log() As LoggerBase
-            Return Nothing
+            Return New LoggerBase()
         End Function
 
         Public Sub Log(level As LogLevel, format As String, ParamArray args() As Object)

@@ -109,10 +109,10 @@ Public Class JobTests
         Using s As New Station({Station.Tag96})
             Directory.Move(s.Service, s.Service & ".away")
             Assert.True(s.WaitFor(Function() s.Form.tsslCoreStatus.BackColor = Color.Yellow))
-            Directory.Move(s.Service & ".away", s.Service)
-            Assert.True(s.WaitFor(Function() s.Form.tsslCoreStatus.BackColor = Color.Green))
             s.Scan()
-            Assert.True(s.WaitFor(Function() s.Observations.Contains(",Feedback,A1123456789,Recode Station 1,")))
+            Directory.Move(s.Service & ".away", s.Service)
+            Assert.True(s.WaitFor(Function() s.Form.tsslCoreStatus.BackColor = Color.Green AndAlso s.Form.tsslCoreStatus.Text = "76007651"))
+            Assert.True(s.WaitFor(Function() s.Form.tsslCoreStatus.Text = "7600" AndAlso s.Observations.Contains(",Feedback,A1123456789,Recode Station 1,")))
         End Using
     End Sub
 
