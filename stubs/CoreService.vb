@@ -129,8 +129,9 @@ Namespace NorthernApex.CabineTRACK.CWS.Comm
 
         Protected Overrides Sub Cycle()
             ' A client whose connection changed resumes sending on its next cycle.
-            If IsConnected <> _connected Then
-                _connected = IsConnected
+            Dim connected = IsConnected
+            If connected <> _connected Then
+                _connected = connected
                 RaiseEvent ConnectionStatusChanged(Me, _connected)
                 Return
             End If

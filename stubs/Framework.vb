@@ -156,7 +156,7 @@ Namespace NorthernApex.Threading
     Public MustInherit Class ThreadManager
         Private _thread As Thread
         Private _stop As Boolean
-        Protected Interval As Integer = 200
+        Private Const Interval As Integer = 200
 
         Public Overridable Sub Start()
             _stop = False
