@@ -27,6 +27,7 @@ Partial Public Class frmMain
 
     Private Sub InitializeForm(form As frmMain)
         form.RestoreWindowState()
+        AddHandler form.FormClosed, Sub() form.SaveWindowState()
     End Sub
 
     Private Sub InitializeUserIDDataSource()

@@ -21,7 +21,7 @@ Public Class frmOptions
             Me.tlpSettings.Controls.Add(New Label() With {.Text = key, .AutoSize = True})
             Me.tlpSettings.Controls.Add(New TextBox() With {.Name = "txt" & key, .Text = App.Configuration(key), .Width = 250})
         Next
-        Me.btnOK = New Button() With {.Name = "btnOK", .Text = "OK", .DialogResult = DialogResult.OK, .Dock = DockStyle.Right}
+        Me.btnOK = New Button() With {.Name = "btnOK", .Text = "OK", .Dock = DockStyle.Right}
         Me.btnCancel = New Button() With {.Name = "btnCancel", .Text = "Cancel", .DialogResult = DialogResult.Cancel, .Dock = DockStyle.Right}
         Me.Controls.AddRange(New Control() {Me.btnOK, Me.btnCancel, Me.tlpSettings})
         Me.AcceptButton = Me.btnOK
@@ -32,10 +32,23 @@ Public Class frmOptions
     End Sub
 
     Private Sub OnOKClick(sender As Object, e As EventArgs) Handles btnOK.Click
+        ' --- Each typed value is read through its Configuration property on an unsaved copy first;
+        '     one that can't be read saves nothing and keeps the dialog open
+        Dim typed As New Configuration()
+        For Each key In Settings
+            typed(key) = Me.tlpSettings.Controls("txt" & key).Text
+            Try
+                CallByName(typed, key, CallType.Get)
+            Catch
+                MessageBox.Show(String.Format("{0}: ""{1}"" is not a valid value.", key, typed(key)), "Options", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return
+            End Try
+        Next
         For Each key In Settings
             App.Configuration(key) = Me.tlpSettings.Controls("txt" & key).Text
         Next
         App.Configuration.Write()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
 End Class

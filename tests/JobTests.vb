@@ -139,16 +139,18 @@ Public Class JobTests
 
     <Fact>
     Public Sub CloseDuringARunAsksAndNoKeepsTheWindow()
-        Using s As New Station({Station.Tag96})
+        Using s As New Station({Station.Tag96}, "FormPosition", "0,0")
             Assert.True(s.WaitFor(Function() s.Mode = "ReadTags"))
             s.Answer(Station.Click("No"))
             s.Form.mnuExit.PerformClick()
             Assert.False(s.Form.IsDisposed)
             Assert.True(s.Form.Visible)
+            s.Form.Location = New Point(100, 80)
             s.Answer(Station.Click("Yes"))
             s.Form.mnuExit.PerformClick()
             Assert.True(s.Form.IsDisposed)
             Assert.Equal(2, s.Captions.Count)
+            Assert.Equal(New Point(100, 80), New Configuration().FormPosition)
         End Using
     End Sub
 

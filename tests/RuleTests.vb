@@ -70,6 +70,31 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub OptionsSaveNothingWhileAValueCantBeReadAndKeepTheDialogOpen()
+        Using s As New Station({})
+            Dim kept As Object() = Nothing
+            s.Answer(Station.Password("admin"))
+            ' --- Run from the message loop, so that the message box the first OK shows gets answered
+            s.Answer(Sub(f) f.BeginInvoke(New Action(Sub()
+                                                         Dim closings = 0
+                                                         AddHandler f.FormClosing, Sub() closings += 1
+                                                         Dim power = f.Controls.Find("txtReadPower", True)(0)
+                                                         power.Text = "high"
+                                                         Station.Click("OK")(f)
+                                                         kept = {closings, power.Text, New Configuration().ReadPower}
+                                                         power.Text = "2000"
+                                                         Station.Click("OK")(f)
+                                                     End Sub)))
+            s.Answer(Station.Click("OK"))
+            s.Form.mnuOptions.PerformClick()
+            Assert.Equal("Options", s.Captions(2))
+            Assert.Equal({0, "high", 3000}, kept)
+            Assert.Equal(2000, New Configuration().ReadPower)
+            Assert.False(s.Form.IsDisposed)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub IdleStationClosesWithoutAsking()
         Using s As New Station({})
             Assert.True(s.WaitFor(Function() s.Mode = "Idle"))
