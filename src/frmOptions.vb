@@ -45,7 +45,7 @@ Public Class frmOptions
             End Try
         Next
         For Each key In Settings
-            App.Configuration(key) = Me.tlpSettings.Controls("txt" & key).Text
+            App.Configuration(key) = typed(key)
         Next
         App.Configuration.Write()
         Me.DialogResult = DialogResult.OK
