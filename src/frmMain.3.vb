@@ -17,7 +17,9 @@ Partial Public Class frmMain
         lblRecodeScanTagDescription.Text = Nothing
         lblRecodeScanTagTagID.Text = Nothing
 
-        ' Assumes the history list already holds a row and that the newest one sits at index 0.
+        ' The scanned tag's row is the newest one, at index 0. With no scanned tag there is no row
+        ' to recode.
+        If _currentTag Is Nothing Then Return
         Dim n As ListViewItem = lsvRecodeRecords.Items(0)
         n.ImageIndex = WriteTagResult.Pass
         n.SubItems(1).Text = ""
@@ -34,6 +36,7 @@ Partial Public Class frmMain
     Private Sub OnSaveRecordClicked(e As Object, j As EventArgs)
         SetRunMode(RunModes.Idle)
 
+        If _currentTag Is Nothing Then Return
         Dim k As ListViewItem = lsvRecodeRecords.Items(0)
         k.ImageIndex = WriteTagResult.Saved
         k.SubItems(1).Text = ""

@@ -25,7 +25,7 @@ Partial Public Class frmMain
 			' Only the first read is used as the current tag.
 			_currentTag = e(0)
 
-			Dim objAWCTag As IAWCTag = CType(_currentTag.EPCData, IAWCTag)
+			Dim objAWCTag As IAWCTag = TryCast(_currentTag.EPCData, IAWCTag)
 			If Not (objAWCTag Is Nothing) Then
 				StartRecodeRun()
 

@@ -23,12 +23,11 @@ Partial Public Class frmMain
         'establish some base values first
         Select Case Me._runMode
             Case RunModes.Idle,
-                RunModes.RecodeScanTags
+                RunModes.RecodeScanTags,
+                RunModes.TagInitialization
 
             ' Binds the locals to the form's controls; the steps below write through these locals
             ' only.
-            Case RunModes.TagInitialization
-
                 lblLastRead = Me.lblLastTagIdValue
                 lblValidTags = Me.lblMessageValue
                 lbltoRecodeEC = Me.lblCountStatus
@@ -63,7 +62,7 @@ Partial Public Class frmMain
                 lblLastRead.WriteSafeControlText(tagEc)
                 ecToConfigure = True
             Else
-                lblValidTags.WriteSafeControlText("")
+                lblLastRead.WriteSafeControlText("")
             End If
 
             lblValidTags.WriteSafeControlText(Nothing)
@@ -125,6 +124,7 @@ Partial Public Class frmMain
                 End If
             End If
         Catch ex As Exception
+            LoggerBase.Log(LogLevel.Warning, "An exception occurred while handling the shift change.", ex)
         End Try
 
     End Sub

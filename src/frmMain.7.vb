@@ -153,6 +153,7 @@ Partial Public Class frmMain
                     '' Passwords did not match
                     Dim result = MessageBox.Show("The password you entered was incorrect." & Environment.NewLine & Environment.NewLine & "Retry?" _
                                        , "Access Denied", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
+                    If result = DialogResult.Yes Then retVal = VerifyPassword(pwd)
                 End If
             End If
         End Using

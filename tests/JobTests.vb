@@ -73,6 +73,10 @@ Public Class JobTests
     <Fact>
     Public Sub RecodeItemDoorCorrectAndCancelMarkTheTopRow()
         Using s As New Station({Station.Tag96})
+            ' --- With no tag scanned yet, there is no row to mark
+            s.Form.btnRecodeScanTagDoorCorrect.PerformClick()
+            s.Form.btnRecodeScanTagRecodeItem.PerformClick()
+            Assert.Equal("Idle", s.Mode)
             s.Scan()
             s.Form.btnRecodeScanTagDoorCorrect.PerformClick()
             Dim top = s.Form.lsvRecodeRecords.Items(0)
@@ -155,17 +159,26 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub ShiftChangeUpdatesTheStatusStrip()
-        Dim start = Date.Now.AddSeconds(3)
+    Public Sub ShiftChangeUpdatesTheStatusStripAndTheCurrentTag()
+        Dim start = Date.Now.AddSeconds(5)
         start = start.AddMilliseconds(-start.Millisecond)
         Dim at = Function(t As Date) t.TimeOfDay.ToString("hh\:mm\:ss")
-        Using s As New Station({}, "ShiftStartTime", at(start), "ShiftEndTime", at(start.AddHours(1)), "ShiftClosure", at(start.AddHours(2)))
-            Assert.Equal("Shift 3 - " & start.AddHours(2).AddDays(-1).ToString(), s.Form.tsslCurrentShift.Text)
+        Using s As New Station({Station.NotAwc}, "ShiftStartTime", at(start), "ShiftEndTime", at(start.AddSeconds(2)), "ShiftClosure", at(start.AddSeconds(4)))
+            Assert.Equal("Shift 3 - " & start.AddSeconds(4).AddDays(-1).ToString(), s.Form.tsslCurrentShift.Text)
+            ' --- A tag that is no AWC tag keeps the station in RecodeScanTags
+            s.Scan()
             s.Form.txtRecodeNewManufacturingNumber.Text = "615300202"
-            File.Delete(Path.Combine(s.Service, "records.txt"))
+            Dim tags = DirectCast(GetType(frmMain).GetField("_tagManager", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(s.Form), NorthernApex.CabineTRACK.CWS.Comm.TagManager)
+            tags.CurrentTag = NorthernApex.CabineTRACK.AWC.AWCTag.ParseEPC(Station.Tag96)
             Assert.True(s.WaitFor(Function() s.Form.tsslCurrentShift.Text = "Shift 1 - " & start.ToString()))
+            Assert.Equal("01", s.Form.lblLastTagIdValue.Text)
+            tags.CurrentTag = Nothing
+            Assert.True(s.WaitFor(Function() s.Form.tsslCurrentShift.Text.StartsWith("Shift 2 - ")))
+            Assert.Equal("", s.Form.lblLastTagIdValue.Text)
+            File.Delete(Path.Combine(s.Service, "records.txt"))
+            Assert.True(s.WaitFor(Function() s.Form.tsslCurrentShift.Text.StartsWith("Shift 3 - ")))
             ' The shift change validates the form again, and the number is no longer on the service.
-            Assert.True(s.WaitFor(Function() Not s.Form.btnRecodeWrite.Enabled))
+            Assert.False(s.Form.btnRecodeWrite.Enabled)
         End Using
     End Sub
 
