@@ -88,14 +88,14 @@ Partial Public Class frmMain
 
     Private Sub UpdateProgressLabel(lbl As Label)
 
-        ' _readCount2 is the expected total; at zero or below only the read count is shown. Below
+        ' At an expected total of zero or below only the read count is shown. Below
         ' the total, the remaining count is also passed, e.g. 7 read of 10 leaves 3.
-        If Me._readCount2 > 0 Then
-            If Me._readCount < Me._readCount2 Then
-                lbl.WriteSafeControlText(String.Format("", Me._readCount, Me._readCount2, Me._readCount2 - Me._readCount))
+        If Me._expectedReadCount > 0 Then
+            If Me._readCount < Me._expectedReadCount Then
+                lbl.WriteSafeControlText(String.Format("", Me._readCount, Me._expectedReadCount, Me._expectedReadCount - Me._readCount))
                 Return
             End If
-            lbl.WriteSafeControlText(String.Format("", Me._readCount, Me._readCount2))
+            lbl.WriteSafeControlText(String.Format("", Me._readCount, Me._expectedReadCount))
             Return
         End If
 

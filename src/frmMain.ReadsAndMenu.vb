@@ -11,7 +11,7 @@ Imports Westwind.Utilities
 Partial Public Class frmMain
 	Inherits Form
 
-	Private Sub ProcessTagReads(ByVal e As List(Of RFIDTag))
+	Private Sub ProcessTagReads(ByVal tags As List(Of RFIDTag))
 		' Status is cleared and repainted before the service lookup so a stale message never shows
 		' while it runs.
 		lblStatus.Text = Nothing
@@ -19,11 +19,11 @@ Partial Public Class frmMain
 
 		' More than four reads is reported and nothing else is processed; with no reads the status
 		' simply stays blank.
-		If (e.Count > 4) Then
+		If (tags.Count > 4) Then
 			lblStatus.Text = My.Resources.Strings.App_TooManyAntennasMessage
-		ElseIf (e.Count <> 0) Then
+		ElseIf (tags.Count <> 0) Then
 			' Only the first read is used as the current tag.
-			_currentTag = e(0)
+			_currentTag = tags(0)
 
 			Dim objAWCTag As IAWCTag = TryCast(_currentTag.EPCData, IAWCTag)
 			If Not (objAWCTag Is Nothing) Then
@@ -74,8 +74,8 @@ Partial Public Class frmMain
 
 	Private Sub OnResetCountClick(sender As Object, e As EventArgs)
 		lvwInventory.Items.Clear()
-		SelectedIndex = 0
-		lblReadTagCount.Text = SelectedIndex.ToString()
+		_distinctTagCount = 0
+		lblReadTagCount.Text = _distinctTagCount.ToString()
 	End Sub
 
 	Private Sub StartIdleMode()
@@ -102,7 +102,7 @@ Partial Public Class frmMain
 		End If
 	End Sub
 
-	Private Sub OnClearClick(sender As Object, e As EventArgs)
+	Private Sub OnColorUpdateTick(sender As Object, e As EventArgs)
 		UpdateTagAges()
 	End Sub
 

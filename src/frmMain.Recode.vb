@@ -13,7 +13,7 @@ Partial Public Class frmMain
 
 #Region "Event Handlers"
 
-    Private Sub OnAddRecordClicked(e As Object, j As EventArgs)
+    Private Sub OnAddRecordClicked(sender As Object, e As EventArgs)
         lblRecodeScanTagDescription.Text = Nothing
         lblRecodeScanTagTagID.Text = Nothing
 
@@ -28,12 +28,12 @@ Partial Public Class frmMain
         SetRunMode(RunModes.PendingRecode)
     End Sub
 
-    Private Sub OnCancelClicked(e As Object, j As EventArgs)
+    Private Sub OnCancelClicked(sender As Object, e As EventArgs)
         tbcRecodeSteps.SelectedIndex = 0
         SetRunMode(RunModes.Idle)
     End Sub
 
-    Private Sub OnSaveRecordClicked(e As Object, j As EventArgs)
+    Private Sub OnSaveRecordClicked(sender As Object, e As EventArgs)
         SetRunMode(RunModes.Idle)
 
         If _currentTag Is Nothing Then Return
@@ -48,7 +48,7 @@ Partial Public Class frmMain
         tbcRecodeSteps.SelectedIndex = 0
     End Sub
 
-    Private Sub OnWriteTagClicked(e As Object, j As EventArgs)
+    Private Sub OnWriteTagClicked(sender As Object, e As EventArgs)
         ' Writing is only allowed after a record has been added; clicks in any other mode are
         ' ignored.
         If _runMode <> RunModes.PendingRecode Then
@@ -73,13 +73,13 @@ Partial Public Class frmMain
     ''' AWC96 tags take the item number as Int32 and AWC128 tags as Int64; any other tag type
     ''' returns False. Parse throws on text that is not a number or does not fit the type.
     ''' </summary>
-    Private Function GetAwcTagValue(ByVal e As NorthernApex.RFID.EPCglobal.TDS.EPCEncoding, ByVal j As String) As Object
-        Dim tag = DirectCast(e, NorthernApex.CabineTRACK.AWC.IAWCTag)
+    Private Function GetAwcTagValue(ByVal epcData As NorthernApex.RFID.EPCglobal.TDS.EPCEncoding, ByVal itemNumber As String) As Object
+        Dim tag = DirectCast(epcData, NorthernApex.CabineTRACK.AWC.IAWCTag)
 
         If TypeOf tag Is AWC96 Then
-            Return Int32.Parse(j)
+            Return Int32.Parse(itemNumber)
         ElseIf TypeOf tag Is AWC128 Then
-            Return Int64.Parse(j)
+            Return Int64.Parse(itemNumber)
         End If
 
         Return False
@@ -109,54 +109,54 @@ Partial Public Class frmMain
         Return False
     End Function
 
-    Private Sub ResetScanState(e As Boolean)
+    Private Sub ResetScanState(clearItemNumber As Boolean)
         Dim found As Boolean = _readerControl.SetCurrentProtocol(5)
 
         SetRunning(True)
         SetRunMode(RunModes.Recoding)
 
-        If e Then
+        If clearItemNumber Then
             txtRecodeNewManufacturingNumber.Text = Nothing
             lblRecodeNewItemNumDescription.Text = Nothing
         End If
     End Sub
 
-    Private Sub ProcessTagWrite(e As RFIDTag, j As String, k As Byte)
+    Private Sub ProcessTagWrite(tag As RFIDTag, itemNumber As String, processCode As Byte)
         SetRunning(True)
         SetRunMode(RunModes.Recoding)
-        M5eControlHelper.WriteMemory(_readerControl, e, j, CType(k, NorthernApex.CabineTRACK.AWC.ProcessCodes))
+        M5eControlHelper.WriteMemory(_readerControl, tag, itemNumber, CType(processCode, NorthernApex.CabineTRACK.AWC.ProcessCodes))
     End Sub
 
 
-    Private Sub AddTagToList(e As Boolean, ByVal j As WriteTagRecord, k As String)
-        If j Is Nothing Then Return
+    Private Sub AddTagToList(success As Boolean, ByVal record As WriteTagRecord, [error] As String)
+        If record Is Nothing Then Return
 
         Dim other As ListViewItem
 
         ' Rows are keyed by the original EPC, so repeated results for one tag update a single row.
-        If lsvRecodeRecords.Items.ContainsKey(j.OriginalTag.EPC) = False Then
+        If lsvRecodeRecords.Items.ContainsKey(record.OriginalTag.EPC) = False Then
             ' Shows the tag id when there is one, and falls back to the EPC otherwise.
-            If String.IsNullOrEmpty(j.OriginalTag.TagId) Then
-                other = New ListViewItem(New String() {j.OriginalTag.EPC, "", k})
+            If String.IsNullOrEmpty(record.OriginalTag.TagId) Then
+                other = New ListViewItem(New String() {record.OriginalTag.EPC, "", [error]})
             Else
-                other = New ListViewItem(New String() {j.OriginalTag.TagId, "", k})
+                other = New ListViewItem(New String() {record.OriginalTag.TagId, "", [error]})
             End If
 
-            other.Name = j.OriginalTag.EPC
+            other.Name = record.OriginalTag.EPC
             lsvRecodeRecords.Items.Insert(0, other)
         Else
-            other = lsvRecodeRecords.Items(j.OriginalTag.EPC)
+            other = lsvRecodeRecords.Items(record.OriginalTag.EPC)
         End If
 
-        If e Then
+        If success Then
             other.ImageIndex = WriteTagResult.Pass
-            other.SubItems(1).Text = j.Tag.TagId
+            other.SubItems(1).Text = record.Tag.TagId
             other.SubItems(2).Text = Message.GetString(6219)
 
             'Record the tag that we just passed in the history
-            SelectListItem(lsvRecodeRecords, other)
+            MoveListItemToTop(lsvRecodeRecords, other)
 
-            PublishTagObservation(DirectCast(j.Tag, IAWCTag), TagObservation.ObservationType.Recoded)
+            PublishTagObservation(DirectCast(record.Tag, IAWCTag), TagObservation.ObservationType.Recoded)
 
             _readCount += 1
             ' ResetScanState leaves the mode at Recoding, so Idle has to be set after it.
@@ -169,38 +169,37 @@ Partial Public Class frmMain
             tbcRecodeSteps.SelectedIndex = 0
         Else
             other.ImageIndex = WriteTagResult.Fail
-            other.SubItems(2).Text = k
+            other.SubItems(2).Text = [error]
         End If
     End Sub
 
-    Private Sub SelectListItem(listView As ListView, lvi As ListViewItem)
+    Private Sub MoveListItemToTop(listView As ListView, lvi As ListViewItem)
         ' The row itself is moved to the top: removed from the list first, then inserted. A
         ' clone of it shows no sub-item text under Mono.
         listView.Items(lvi.Index).Remove()
         listView.Items.Insert(0, lvi)
     End Sub
 
-    Private Sub AddObservedTag(e As IAWCTag)
+    Private Sub AddObservedTag(tag As IAWCTag)
         Dim other As ListViewItem
 
         ' Each EPC is added and published as Encoded only once while its row is in the list.
-        If lsvRecodeRecords.Items.ContainsKey(e.EPC) Then
-            other = lsvRecodeRecords.Items(e.EPC)
+        If lsvRecodeRecords.Items.ContainsKey(tag.EPC) Then
             Return
         End If
 
-        other = New ListViewItem(New String() {e.EPC, "", ""})
-        other.Name = e.EPC
+        other = New ListViewItem(New String() {tag.EPC, "", ""})
+        other.Name = tag.EPC
         other.ImageIndex = WriteTagResult.NotProcessed
         lsvRecodeRecords.Items.Insert(0, other)
 
-        PublishTagObservation(e, TagObservation.ObservationType.Encoded)
+        PublishTagObservation(tag, TagObservation.ObservationType.Encoded)
     End Sub
 
-    Private Sub RecordTagPair(e As IAWCTag, j As IAWCTag, k As Boolean, l As String)
-        If k Then
-            PublishTagObservation(e, TagObservation.ObservationType.Encoded)
-            PublishTagObservation(j, TagObservation.ObservationType.Recoded)
+    Private Sub RecordTagPair(originalTag As IAWCTag, recodedTag As IAWCTag, success As Boolean, [error] As String)
+        If success Then
+            PublishTagObservation(originalTag, TagObservation.ObservationType.Encoded)
+            PublishTagObservation(recodedTag, TagObservation.ObservationType.Recoded)
 
             _readCount += 1
             ' The next write needs a freshly read tag.
@@ -209,8 +208,8 @@ Partial Public Class frmMain
 
         SetRunning(True)
 
-        ' The reset is skipped while _readCount2 is zero.
-        If _readCount2 > 0 And _readCount >= _readCount2 Then
+        ' The reset is skipped while _expectedReadCount is zero.
+        If _expectedReadCount > 0 And _readCount >= _expectedReadCount Then
             ResetScanState(True)
         End If
     End Sub

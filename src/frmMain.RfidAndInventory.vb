@@ -139,9 +139,9 @@ Partial Public Class frmMain
                 item.UseItemStyleForSubItems = True
                 ' New tags go at the top so the latest arrivals stay visible.
                 lvwInventory.Items.Insert(0, item)
-                ' SelectedIndex counts distinct tags added, not total reads.
-                SelectedIndex += 1
-                lblReadTagCount.Text = SelectedIndex.ToString()
+                ' Counts distinct tags added, not total reads.
+                _distinctTagCount += 1
+                lblReadTagCount.Text = _distinctTagCount.ToString()
             End If
         Next
         Me.ResumeLayout()

@@ -450,7 +450,7 @@ Partial Class frmMain
         AddHandler Me.btnRecodeCancel.Click, AddressOf Me.OnCancelClicked
         AddHandler Me.btnRecodeWrite.Click, AddressOf Me.OnWriteTagClicked
         AddHandler Me.btnClearInventory.Click, AddressOf Me.OnResetCountClick
-        AddHandler Me.tmrInventoryColorUpdate.Tick, AddressOf Me.OnClearClick
+        AddHandler Me.tmrInventoryColorUpdate.Tick, AddressOf Me.OnColorUpdateTick
         AddHandler Me.tmrPoll.Tick, AddressOf Me.OnPollTick
     End Sub
 End Class

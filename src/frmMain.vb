@@ -38,10 +38,10 @@ Partial Public Class frmMain
     Private _isRunning As Boolean
     Private _actionButton As Button
     Private _pendingMessage As String
-    Private _readCount2 As Integer
+    Private _expectedReadCount As Integer
     Private _formatTagIds As Boolean
     Private _readCount As Integer
-    Private SelectedIndex As Integer
+    Private _distinctTagCount As Integer
     Private _currentRecord As CWSRFIDRecord
     Private _currentTag As RFIDTag
     Private _shiftManager As ShiftManager
