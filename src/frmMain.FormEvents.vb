@@ -154,7 +154,7 @@ Partial Public Class frmMain
             End Select
 
             ' Only No cancels the close; Yes lets it go ahead with the run still active.
-            e.Cancel = CBool(IIf(response = System.Windows.Forms.DialogResult.No, True, False))
+            e.Cancel = (response = System.Windows.Forms.DialogResult.No)
         End If
 
     End Sub

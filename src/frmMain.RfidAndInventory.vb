@@ -132,7 +132,7 @@ Partial Public Class frmMain
                     End If
                 End If
 
-                item = New ListViewItem(New String() {epc, info, (1).ToString()})
+                item = New ListViewItem(New String() {epc, info, "1"})
                 item.Name = epc
                 item.BackColor = Color.Yellow
                 item.Tag = DateTime.Now
